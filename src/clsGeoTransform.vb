@@ -6,11 +6,9 @@ Imports System.Drawing
 Imports System.Windows.Forms
 
 ''' <summary>
-''' This GUID must match ClassId, or registration and creation refer to different classes.
+''' ComClass gives the class the GUID ClassId, to which registration and creation refer.
 ''' </summary>
-<Guid("ef85b0f5-338a-44da-b8f8-69df39cac218"), _
- ClassInterface(ClassInterfaceType.None), _
- ProgId("GeoTransform.clsGeoTransform"), _
+<ProgId("GeoTransform.clsGeoTransform"), _
  ComClass(clsGeoTransform.ClassId, clsGeoTransform.InterfaceId, clsGeoTransform.EventsId)> _
 Public NotInheritable Class clsGeoTransform
     Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseCommand
