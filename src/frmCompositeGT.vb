@@ -170,8 +170,9 @@ errHandler:
                 OkCancel = MsgBoxResult.Cancel
                 pGTComposite = Nothing
         End Select
-        ' The form is hidden, not closed, so the caller can still read OkCancel and pGTComposite.
-        Me.Visible = False
+        ' Closing a form shown with ShowDialog hides it without disposing it, so the caller can
+        ' still read OkCancel and pGTComposite, and the owner is enabled again.
+        Me.Close()
     End Sub
 
     Private Sub cmbGT_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles cmbGT1.Validating, cmbGT2.Validating
