@@ -336,7 +336,7 @@ Public Class frmGeoTransform
         While Not pGT Is Nothing
             Dim pGCS1, pGCS2 As ISpatialReference
             pGT.GetSpatialReferences(pGCS1, pGCS2)
-            Debug.Print(pGT.Name, dir, pGCS1.Name, pGCS2.Name)
+            Debug.Print("{0}" & vbTab & "{1}" & vbTab & "{2}" & vbTab & "{3}", pGT.Name, dir, pGCS1.Name, pGCS2.Name)
             pGTOS.Next(dir, pGT)
         End While
     End Sub
