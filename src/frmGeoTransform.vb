@@ -248,6 +248,9 @@ Public Class frmGeoTransform
 
         ' select geotransformation in cmbGeoTransform
         If iIdxGT > 0 Then cmbGeoTransform.SelectedIndex = iIdxGT Else cmbGeoTransform.SelectedIndex = iIdxNone
+        ' SelectionChangeCommitted removes this previous choice, whether it fires before or after
+        ' SelectedIndexChanged.
+        pOldGT = DirectCast(cmbGeoTransform.SelectedItem, GTList).GT
 
     End Sub
 
@@ -345,10 +348,6 @@ Public Class frmGeoTransform
         ' select current geographic transformation 
         ' set composite transformation elements of the current transformation
         Dim pGT As IGeoTransformation = DirectCast(cmbGeoTransform.SelectedItem, GTList).GT
-        ' This is set on every selection change, including the programmatic ones from
-        ' lstGCS_SelectedIndexChanged. SelectionChangeCommitted uses it to remove the previous
-        ' choice.
-        pOldGT = pGT
         lblMethod.Text = ""
         ' The empty entry has no transformation, so the method label stays blank.
         If pGT Is Nothing Then Return
@@ -402,6 +401,7 @@ Public Class frmGeoTransform
             pNewMapGTOS.Set(esriTransformDirection.esriTransformForward, pGTCur)
             pNewMapGTOS.Set(esriTransformDirection.esriTransformReverse, pGTCur)
         End If
+        pOldGT = pGTCur
     End Sub
 
     ''' <summary>
