@@ -34,11 +34,12 @@ Module Program
 
         Dim factory As New SpatialReferenceEnvironment
         Dim mapSystem As ISpatialReference = If(args.Length > 0, SpatialReferenceOf(factory, args(0)), Nothing)
-        If mapSystem Is Nothing Then
+        If args.Length = 0 Then
             Console.Error.WriteLine("usage: ArcMap.exe /register | /u | MAP [LAYER...]  (spatial reference codes)")
             Return 1
         End If
-        Dim map As New Map(mapSystem)
+        ' A map code that the table lacks gives a map whose coordinate system is unknown.
+        Dim map As New Map(If(mapSystem, New UnknownCoordinateSystem))
         For Each code As String In args.Skip(1)
             Dim layerSystem As ISpatialReference = SpatialReferenceOf(factory, code)
             map.AddLayer(New FeatureLayer(If(layerSystem Is Nothing, code, layerSystem.Name), layerSystem))

@@ -77,6 +77,15 @@ Namespace ESRI.ArcGIS.Geometry
         End Sub
     End Class
 
+    ''' <summary>The system of a map that has no known coordinate system.</summary>
+    Public Class UnknownCoordinateSystem
+        Inherits CoordinateSystem
+
+        Public Sub New()
+            MyBase.New(0, "Unknown")
+        End Sub
+    End Class
+
     Public Class ProjectedCoordinateSystem
         Inherits CoordinateSystem
         Implements IProjectedCoordinateSystem
