@@ -153,8 +153,9 @@ Public Class frmGeoTransform
         ' This raises lstGCS_SelectedIndexChanged, so Map must already be set. With no usable
         ' layer nothing is selected and the combo box stays empty.
         If lstGCS.Items.Count > 0 Then lstGCS.SelectedIndex = 0
-        ' populate output GCS text box
-        txtMapGCS.Text = GetGCS(pMap.SpatialReference).Name
+        ' populate output GCS text box; a map whose system is unknown leaves it empty
+        Dim pGCSMap As IGeographicCoordinateSystem = GetGCS(pMap.SpatialReference)
+        If Not pGCSMap Is Nothing Then txtMapGCS.Text = pGCSMap.Name
 
     End Sub
 
@@ -199,6 +200,9 @@ Public Class frmGeoTransform
     ''' with no transformation.
     ''' </summary>
     Private Sub lstGCS_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstGCS.SelectedIndexChanged
+        ' With no layer's system to convert from, as the New buttons find in a map without one, the
+        ' combo box stays as it is.
+        If lstGCS.SelectedItem Is Nothing Then Return
         ' load geographic transformations to cmbGeoTransform
         LoadGeoTrans(DirectCast(lstGCS.SelectedItem, GCSList).CGS, pMap.SpatialReference, pPredefinedGT)
 
@@ -216,7 +220,8 @@ Public Class frmGeoTransform
 
         pMapGTOS.Next(direct, pGT)
         Dim pGCS1, pGCS2 As ISpatialReference
-        While Not pGT Is Nothing
+        ' A map whose system is unknown has no pair, so none of its own transformations is listed.
+        While Not pGT Is Nothing And Not pGCSMap Is Nothing
             pGT.GetSpatialReferences(pGCS1, pGCS2)
             ' VB's And binds tighter than Or, so this matches either direction of the pair. The
             ' test compares factory codes only, not the full equality used in LoadGeoTrans. Both
@@ -322,10 +327,11 @@ Public Class frmGeoTransform
     End Sub
 
     ''' <summary>
-    ''' The call goes to pClone1, so the first argument must not be Nothing.
+    ''' The call goes to pClone1. Nothing as the first argument, such as the geographic system of a
+    ''' map whose system is unknown, equals nothing.
     ''' </summary>
     Public Function IsEqual(ByVal pClone1 As IClone, ByVal pClone2 As IClone) As Boolean
-        IsEqual = pClone1.IsEqual(pClone2)
+        IsEqual = Not pClone1 Is Nothing AndAlso pClone1.IsEqual(pClone2)
     End Function
 
     ''' <summary>

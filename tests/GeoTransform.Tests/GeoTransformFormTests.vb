@@ -15,7 +15,20 @@ Public Class GeoTransformFormTests
             Assert.Equal(0, dialog.lstGCS.SelectedIndex)
             Assert.Equal("GCS_Pulkovo_1942", dialog.txtMapGCS.Text)
         End Using
+
+        ' A map whose system is unknown has nothing to convert into.
+        Using dialog As frmGeoTransform = OpenDialog(UnknownMap())
+            Assert.Equal({"GCS_WGS_1984"}, Items(dialog.lstGCS))
+            Assert.Equal("", dialog.txtMapGCS.Text)
+            Assert.Equal({"<None>"}, Items(dialog.cmbGeoTransform))
+        End Using
     End Sub
+
+    Private Function UnknownMap() As Map
+        Dim map As New Map(New UnknownCoordinateSystem)
+        map.AddLayer(New FeatureLayer("4326", Factory.CreateGeographicCoordinateSystem(4326)))
+        Return map
+    End Function
 
     <Fact>
     Public Sub UsingListsThePredefinedThenTheMapsOwnTransformationsAndSelectsTheOneInUse()
@@ -86,9 +99,9 @@ Public Class GeoTransformFormTests
     <Fact>
     Public Sub NewGoogleToPulkovoAddsTheCompositeToBothSetsAndTheLists()
         Dim map As Map = SampleMap()
+        Dim expected As String() = {"WGS_1984_Major_Auxiliary_Sphere_To_Pulkovo_1942 esriTransformForward", "WGS_1984_Major_Auxiliary_Sphere_To_Pulkovo_1942 esriTransformReverse"}
         Using dialog As frmGeoTransform = OpenDialog(map)
             dialog.cmdPulkovoToGoogle.PerformClick()
-            Dim expected As String() = {"WGS_1984_Major_Auxiliary_Sphere_To_Pulkovo_1942 esriTransformForward", "WGS_1984_Major_Auxiliary_Sphere_To_Pulkovo_1942 esriTransformReverse"}
             Assert.Equal(expected, Entries(map.GeographicTransformations))
             Assert.Equal(expected, Entries(Field(dialog, "pNewMapGTOS")))
 
@@ -99,6 +112,14 @@ Public Class GeoTransformFormTests
                               "WGS_1984_Major_Auxiliary_Sphere_To_WGS_1984" & vbCrLf & "GeocentricTranslation", dialog.lblMethod.Text)
             Assert.Contains("Pulkovo_1942_To_WGS_1984" & vbCrLf & "GeocentricTranslation" & vbCrLf & "Dx = 28", dialog.lblMethod.Text)
         End Using
+
+        ' A map without a layer's system to convert from, or whose own system is unknown, still gets it.
+        For Each other As Map In {New Map(Factory.CreateProjectedCoordinateSystem(28404)), UnknownMap()}
+            Using dialog As frmGeoTransform = OpenDialog(other)
+                dialog.cmdPulkovoToGoogle.PerformClick()
+                Assert.Equal(expected, Entries(other.GeographicTransformations))
+            End Using
+        Next
     End Sub
 
     <Fact>
