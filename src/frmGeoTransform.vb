@@ -176,14 +176,11 @@ Public Class frmGeoTransform
 
     ' set new gto assigning new gt to existing gtos in map
     Private Function CopyGTOS(ByVal pGTOS As IGeoTransformationOperationSet) As IGeoTransformationOperationSet
-        Dim pSpaRefFact As ISpatialReferenceFactory2
         ' The working set is a new set, not the factory's GeoTransformationDefaults, so editing and
         ' cancelling leave the session's defaults alone. It is filled with every direction and
         ' transformation pair from pGTOS.
-        pSpaRefFact = New SpatialReferenceEnvironmentClass
         Dim pNewGTOS As IGeoTransformationOperationSet
         pNewGTOS = New GeoTransformationOperationSet
-        pNewGTOS.RemoveAll()
         pGTOS.Reset()
         Dim dir As esriTransformDirection
         Dim pGT As IGeoTransformation

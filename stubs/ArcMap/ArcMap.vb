@@ -32,14 +32,13 @@ Module Program
             Return 0
         End If
 
-        Dim factory As New SpatialReferenceEnvironment
-        Dim mapSystem As ISpatialReference = If(args.Length > 0, SpatialReferenceOf(factory, args(0)), Nothing)
         If args.Length = 0 Then
             Console.Error.WriteLine("usage: ArcMap.exe /register | /u | MAP [LAYER...]  (spatial reference codes)")
             Return 1
         End If
+        Dim factory As New SpatialReferenceEnvironment
         ' A map code that the table lacks gives a map whose coordinate system is unknown.
-        Dim map As New Map(If(mapSystem, New UnknownCoordinateSystem))
+        Dim map As New Map(If(SpatialReferenceOf(factory, args(0)), New UnknownCoordinateSystem))
         For Each code As String In args.Skip(1)
             Dim layerSystem As ISpatialReference = SpatialReferenceOf(factory, code)
             map.AddLayer(New FeatureLayer(If(layerSystem Is Nothing, code, layerSystem.Name), layerSystem))
