@@ -3,11 +3,11 @@ Imports ESRI.ArcGIS.Geometry
 Public Class GCSList
     Private _GCS As IGeographicCoordinateSystem
     ''' <summary>
-    ''' List controls show this text, so CGS must be set before the item is displayed, or this call
+    ''' List controls show this text, so GCS must be set before the item is displayed, or this call
     ''' throws.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Return _GCS.Name.ToString
+        Return _GCS.Name
     End Function
 
     Public ReadOnly Property FactoryCode() As Long
@@ -16,7 +16,7 @@ Public Class GCSList
         End Get
     End Property
 
-    Public Property CGS() As IGeographicCoordinateSystem
+    Public Property GCS() As IGeographicCoordinateSystem
         Get
             Return _GCS
         End Get

@@ -104,7 +104,7 @@ Public Class frmGeoTransform
                 If Not pGCS Is Nothing Then
                     Dim pGCSList As GCSList
                     pGCSList = New GCSList
-                    pGCSList.CGS = pGCS
+                    pGCSList.GCS = pGCS
                     ' test whether pGCS exists in lstGCS
                     Dim bExists As Boolean = False
                     ' Duplicates are found by display text, so systems that render the same string
@@ -202,14 +202,14 @@ Public Class frmGeoTransform
         ' combo box stays as it is.
         If lstGCS.SelectedItem Is Nothing Then Return
         ' load geographic transformations to cmbGeoTransform
-        LoadGeoTrans(DirectCast(lstGCS.SelectedItem, GCSList).CGS, pMap.SpatialReference, pPredefinedGT)
+        LoadGeoTrans(DirectCast(lstGCS.SelectedItem, GCSList).GCS, pMap.SpatialReference, pPredefinedGT)
 
         ' add GeoTransform from old GeoTransform in the map
         Dim pGTList As GTList
         pGTList = New GTList
         Dim iIdxGT As Integer
         Dim pGCSOutput As IGeographicCoordinateSystem
-        pGCSOutput = DirectCast(lstGCS.SelectedItem, GCSList).CGS
+        pGCSOutput = DirectCast(lstGCS.SelectedItem, GCSList).GCS
         Dim pGCSMap As IGeographicCoordinateSystem
         Dim pGT As IGeoTransformation
         pGCSMap = GetGCS(pMap.SpatialReference)
