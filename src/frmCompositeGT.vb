@@ -28,8 +28,8 @@ Public Class frmCompositeGT
     Private Sub CreateMessage()
         Dim middleCS1 As String = ""
         Dim middleCS2 As String = ""
-        Dim direction1 As String
-        Dim direction2 As String
+        Dim startCS As String
+        Dim endCS As String
 
         If isCorrect(0) Then
             Dim pgt1 As IGeoTransformation = pGTarr(0)
@@ -38,31 +38,31 @@ Public Class frmCompositeGT
             pgt1.GetSpatialReferences(pSp1f, pSp1t)
             If cmbDirection1.SelectedIndex = 0 Then
                 ' Only the first "GCS_" is removed, so names compare without that prefix.
-                direction1 = Replace(pSp1f.Name, "GCS_", "", 1, 1)
+                startCS = Replace(pSp1f.Name, "GCS_", "", 1, 1)
                 middleCS1 = Replace(pSp1t.Name, "GCS_", "", 1, 1)
             Else
-                direction1 = Replace(pSp1t.Name, "GCS_", "", 1, 1)
+                startCS = Replace(pSp1t.Name, "GCS_", "", 1, 1)
                 middleCS1 = Replace(pSp1f.Name, "GCS_", "", 1, 1)
             End If
         Else
-            direction1 = ""
+            startCS = ""
         End If
         If isCorrect(1) Then
-            Dim pgt As IGeoTransformation = pGTarr(1)
-            Dim pSp1f As ISpatialReference
-            Dim pSp1t As ISpatialReference
-            pgt.GetSpatialReferences(pSp1f, pSp1t)
+            Dim pgt2 As IGeoTransformation = pGTarr(1)
+            Dim pSp2f As ISpatialReference
+            Dim pSp2t As ISpatialReference
+            pgt2.GetSpatialReferences(pSp2f, pSp2t)
             If cmbDirection2.SelectedIndex = 0 Then
-                direction2 = Replace(pSp1t.Name, "GCS_", "", 1, 1)
-                middleCS2 = Replace(pSp1f.Name, "GCS_", "", 1, 1)
+                endCS = Replace(pSp2t.Name, "GCS_", "", 1, 1)
+                middleCS2 = Replace(pSp2f.Name, "GCS_", "", 1, 1)
             Else
-                direction2 = Replace(pSp1f.Name, "GCS_", "", 1, 1)
-                middleCS2 = Replace(pSp1t.Name, "GCS_", "", 1, 1)
+                endCS = Replace(pSp2f.Name, "GCS_", "", 1, 1)
+                middleCS2 = Replace(pSp2t.Name, "GCS_", "", 1, 1)
             End If
         Else
-            direction2 = ""
+            endCS = ""
         End If
-        lblMessage.Text = direction1 & " _To_ " & direction2
+        lblMessage.Text = startCS & " _To_ " & endCS
         ' If only one slot is valid, one middle name stays "" and the error shows. If both slots
         ' are invalid, both are "" and no error shows.
         If middleCS1 <> middleCS2 Then
@@ -80,38 +80,38 @@ Public Class frmCompositeGT
         Dim middleCS1 As String = ""
         Dim middleCS2 As String = ""
         Dim pGTComposite As ICompositeGeoTransformation = New CompositeGeoTransformation
-        Dim direction1, direction2 As String
+        Dim startCS, endCS As String
         If isCorrect(0) Then
             Dim pgt1 As IGeoTransformation = pGTarr(0)
             Dim pSp1f As ISpatialReference
             Dim pSp1t As ISpatialReference
             pgt1.GetSpatialReferences(pSp1f, pSp1t)
             If cmbDirection1.SelectedIndex = 0 Then
-                direction1 = Replace(pSp1f.Name, "GCS_", "", 1, 1)
+                startCS = Replace(pSp1f.Name, "GCS_", "", 1, 1)
                 middleCS1 = Replace(pSp1t.Name, "GCS_", "", 1, 1)
             Else
-                direction1 = Replace(pSp1t.Name, "GCS_", "", 1, 1)
+                startCS = Replace(pSp1t.Name, "GCS_", "", 1, 1)
                 middleCS1 = Replace(pSp1f.Name, "GCS_", "", 1, 1)
             End If
         Else
-            direction1 = ""
+            startCS = ""
         End If
         If isCorrect(1) Then
-            Dim pgt As IGeoTransformation = pGTarr(1)
-            Dim pSp1f As ISpatialReference
-            Dim pSp1t As ISpatialReference
-            pgt.GetSpatialReferences(pSp1f, pSp1t)
+            Dim pgt2 As IGeoTransformation = pGTarr(1)
+            Dim pSp2f As ISpatialReference
+            Dim pSp2t As ISpatialReference
+            pgt2.GetSpatialReferences(pSp2f, pSp2t)
             If cmbDirection2.SelectedIndex = 0 Then
-                direction2 = Replace(pSp1t.Name, "GCS_", "", 1, 1)
-                middleCS2 = Replace(pSp1f.Name, "GCS_", "", 1, 1)
+                endCS = Replace(pSp2t.Name, "GCS_", "", 1, 1)
+                middleCS2 = Replace(pSp2f.Name, "GCS_", "", 1, 1)
             Else
-                direction2 = Replace(pSp1f.Name, "GCS_", "", 1, 1)
-                middleCS2 = Replace(pSp1t.Name, "GCS_", "", 1, 1)
+                endCS = Replace(pSp2f.Name, "GCS_", "", 1, 1)
+                middleCS2 = Replace(pSp2t.Name, "GCS_", "", 1, 1)
             End If
         Else
-            direction2 = ""
+            endCS = ""
         End If
-        lblMessage.Text = direction1 & " _To_ " & direction2
+        lblMessage.Text = startCS & " _To_ " & endCS
         If middleCS1 <> middleCS2 Then
             lblErr.ForeColor = Color.Red
             lblErr.Text = "Middle CSs are not equal" & vbCrLf & middleCS1 & "->" & middleCS2
@@ -126,7 +126,7 @@ Public Class frmCompositeGT
             pGTComposite.Add(cmbDirection1.SelectedIndex, pGTarr(0))
             pGTComposite.Add(cmbDirection2.SelectedIndex, pGTarr(1))
             Dim pgtret As IGeoTransformation = pGTComposite
-            pgtret.Name = direction1 & " _To_ " & direction2
+            pgtret.Name = startCS & " _To_ " & endCS
             Return pgtret
         Else
             pGTComposite = Nothing
@@ -189,7 +189,7 @@ errHandler:
             ' spatial reference environment, not looked up in the map's set. An unknown code
             ' leaves pMapGT as Nothing.
             If IsNumeric(DirectCast(sender, ComboBox).Text) Then
-                Dim iGTcode As Integer = CType(((CType(sender, ComboBox)).Text), Integer)
+                Dim iGTcode As Integer = CType(DirectCast(sender, ComboBox).Text, Integer)
                 Dim pSpRefFact As ESRI.ArcGIS.Geometry.ISpatialReferenceFactory2 = New ESRI.ArcGIS.Geometry.SpatialReferenceEnvironment
                 Try
                     pMapGT = pSpRefFact.CreateGeoTransformation(iGTcode)
