@@ -441,13 +441,11 @@ Public Class frmGeoTransform
             Return "GeocentricTranslation"
         ElseIf TypeOf pGT Is IGridTransformation Then
             Dim pGrid As IGridTransformation = DirectCast(pGT, IGridTransformation)
-            Dim sName As String = pGrid.GridDatasetName
-            txt = "Grid Dataset Name = " & sName
+            txt = "Grid Dataset Name = " & pGrid.GridDatasetName
             Return "GridTransformation"
         ElseIf TypeOf pGT Is ILongitudeRotationTransformation Then
             Dim pLR As ILongitudeRotationTransformation = DirectCast(pGT, ILongitudeRotationTransformation)
-            Dim dr As Double = pLR.Rotation
-            txt = "Rotation = " & dr
+            txt = "Rotation = " & pLR.Rotation
             Return "LongitudeRotationTransformation"
         ElseIf TypeOf pGT Is IMolodenskyBadekasTransformation Then
             Dim pMB As IMolodenskyBadekasTransformation = DirectCast(pGT, IMolodenskyBadekasTransformation)
